@@ -163,6 +163,7 @@ Public Class Cargo : Inherits Script
         _MenuPool.Add(MainMenu)
 
         MainMenu.AddItem(itemSpawn)
+        MainMenu.AddItem(itemSpawnAll)
         MainMenu.AddItem(itemNose)
         MainMenu.AddItem(itemRamp)
         MainMenu.AddItem(itemRepair)

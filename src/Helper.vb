@@ -19,7 +19,7 @@ Public Class Helper
 
         ' The key is the model hash as a decimal string. SpawnAll reads the same key, so one
         ' stored height applies to that model in every slot.
-        Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.PlayerChar.LastVehicle.Model.Hash.ToString, 0.0)
+        Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
         If veh = Nothing Then
             ' Saved straight away so the value survives even if nothing else saves the config
             ' later.
