@@ -15,12 +15,13 @@ Module Program
         Dim script As New Cargo()
         Dim line As String = Console.ReadLine()
         While line IsNot Nothing
-            If line.Trim() <> "" Then
-                Console.WriteLine("# " & line.Trim())
+            line = line.Trim()
+            If line <> "" Then
+                Console.WriteLine("# " & line)
                 Try
-                    Run(script, line.Trim().Split({" "c}, StringSplitOptions.RemoveEmptyEntries))
+                    Run(script, line.Split({" "c}, StringSplitOptions.RemoveEmptyEntries))
                 Catch ex As Exception When TypeOf ex Is ArgumentException OrElse TypeOf ex Is FormatException OrElse TypeOf ex Is IndexOutOfRangeException
-                    Console.WriteLine("cannot run '" & line.Trim() & "': " & ex.Message)
+                    Console.WriteLine("cannot run '" & line & "': " & ex.Message)
                 End Try
             End If
             line = Console.ReadLine()

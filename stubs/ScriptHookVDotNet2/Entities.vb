@@ -277,7 +277,7 @@ Namespace GTA
         End Function
 
         Public Sub ToggleMod(toggleMod As VehicleToggleMod, toggle As Boolean)
-            If toggle Then toggleMods.Add(toggleMod) Else toggleMods.Remove(toggleMod)
+            Switch(toggleMods, toggleMod, toggle)
         End Sub
 
         Public Function IsToggleModOn(toggleMod As VehicleToggleMod) As Boolean
@@ -285,7 +285,7 @@ Namespace GTA
         End Function
 
         Public Sub SetNeonLightsOn(light As VehicleNeonLight, isOn As Boolean)
-            If isOn Then neonLights.Add(light) Else neonLights.Remove(light)
+            Switch(neonLights, light, isOn)
         End Sub
 
         Public Function IsNeonLightsOn(light As VehicleNeonLight) As Boolean
@@ -293,12 +293,16 @@ Namespace GTA
         End Function
 
         Public Sub ToggleExtra(extra As Integer, toggle As Boolean)
-            If toggle Then extras.Add(extra) Else extras.Remove(extra)
+            Switch(extras, extra, toggle)
         End Sub
 
         Public Function IsExtraOn(extra As Integer) As Boolean
             Return extras.Contains(extra)
         End Function
+
+        Private Shared Sub Switch(Of T)(switchedOn As HashSet(Of T), part As T, isOn As Boolean)
+            If isOn Then switchedOn.Add(part) Else switchedOn.Remove(part)
+        End Sub
     End Class
 
     Public Class Ped

@@ -42,9 +42,9 @@ Namespace GTA.Native
                 Case Hash.GET_VEHICLE_MOD_VARIATION
                     Return DirectCast(EntityOf(a(0)), Vehicle).GetModVariation(CType(a(1), VehicleMod))
                 Case Hash.IS_ANY_PED_NEAR_POINT
-                    Return World.Entities.Values.OfType(Of Ped)().Any(Function(e) e.Position.DistanceTo(New Vector3(a(0), a(1), a(2))) <= CSng(a(3)))
+                    Return AnyNear(Of Ped)(a)
                 Case Hash.IS_ANY_VEHICLE_NEAR_POINT
-                    Return World.Entities.Values.OfType(Of Vehicle)().Any(Function(e) e.Position.DistanceTo(New Vector3(a(0), a(1), a(2))) <= CSng(a(3)))
+                    Return AnyNear(Of Vehicle)(a)
                 Case Hash.TASK_PLANE_MISSION
                     Dim pilot As Ped = DirectCast(EntityOf(a(0)), Ped)
                     pilot.FlightPlane = DirectCast(EntityOf(a(1)), Vehicle)
@@ -62,6 +62,12 @@ Namespace GTA.Native
                     Host.Show("help: " & String.Concat(TextComponents))
             End Select
             Return Nothing
+        End Function
+
+        ''' <summary>Whether an entity of this kind stands within radius a(3) of the point a(0), a(1), a(2).</summary>
+        Private Shared Function AnyNear(Of T As Entity)(a As Object()) As Boolean
+            Dim point As New Vector3(a(0), a(1), a(2))
+            Return World.Entities.Values.OfType(Of T)().Any(Function(e) e.Position.DistanceTo(point) <= CSng(a(3)))
         End Function
 
         Private Shared Function EntityOf(argument As Object) As Entity
