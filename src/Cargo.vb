@@ -693,9 +693,8 @@ Public Class Cargo : Inherits Script
                     ' reloaded file.
                     Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
                     ' The key is the vehicle's model hash as a decimal string under VEHCOORDS. The
-                    ' fallback is this slot's current Z as text, so a model with no entry reads
-                    ' back whatever Z the slot holds now.
-                    Dim testst As String = Config.GetValue("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, slot1P.Z.ToString)
+                    ' lookup gives Nothing for a model with no entry.
+                    Dim testst As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
                     ' In Visual Basic, a String compared with = Nothing is also true for an empty
                     ' string. So a key that exists with a blank value lands here too: 0 is written
                     ' for that model and the value is treated as "0.0".
@@ -743,7 +742,7 @@ Public Class Cargo : Inherits Script
                         PlayerChar.Task.WarpOutOfVehicle(PlayerChar.LastVehicle)
                     End If
                     Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
-                    Dim testst As String = Config.GetValue("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, slot2P.Z.ToString)
+                    Dim testst As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
                     If testst = Nothing Then
                         Config.SetValue("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, 0)
                         Config.Save()
@@ -779,7 +778,7 @@ Public Class Cargo : Inherits Script
                         PlayerChar.Task.WarpOutOfVehicle(PlayerChar.LastVehicle)
                     End If
                     Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
-                    Dim testst As String = Config.GetValue("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, slot3P.Z.ToString)
+                    Dim testst As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
                     If testst = Nothing Then
                         Config.SetValue("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, 0)
                         Config.Save()
@@ -817,7 +816,7 @@ Public Class Cargo : Inherits Script
                         PlayerChar.Task.WarpOutOfVehicle(PlayerChar.LastVehicle)
                     End If
                     Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
-                    Dim testst As String = Config.GetValue("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, slot4P.Z.ToString)
+                    Dim testst As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
                     If testst = Nothing Then
                         Config.SetValue("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, 0)
                         Config.Save()
@@ -855,7 +854,7 @@ Public Class Cargo : Inherits Script
                         PlayerChar.Task.WarpOutOfVehicle(PlayerChar.LastVehicle)
                     End If
                     Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
-                    Dim testst As String = Config.GetValue("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, slot5P.Z.ToString)
+                    Dim testst As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
                     If testst = Nothing Then
                         Config.SetValue("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, 0)
                         Config.Save()
@@ -892,7 +891,7 @@ Public Class Cargo : Inherits Script
                         PlayerChar.Task.WarpOutOfVehicle(PlayerChar.LastVehicle)
                     End If
                     Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
-                    Dim testst As String = Config.GetValue("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, slot6P.Z.ToString)
+                    Dim testst As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
                     If testst = Nothing Then
                         Config.SetValue("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, 0)
                         Config.Save()
@@ -929,7 +928,7 @@ Public Class Cargo : Inherits Script
                         PlayerChar.Task.WarpOutOfVehicle(PlayerChar.LastVehicle)
                     End If
                     Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
-                    Dim testst As String = Config.GetValue("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, slot7P.Z.ToString)
+                    Dim testst As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
                     If testst = Nothing Then
                         Config.SetValue("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, 0)
                         Config.Save()
@@ -966,7 +965,7 @@ Public Class Cargo : Inherits Script
                         PlayerChar.Task.WarpOutOfVehicle(PlayerChar.LastVehicle)
                     End If
                     Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
-                    Dim testst As String = Config.GetValue("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, slot8P.Z.ToString)
+                    Dim testst As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
                     If testst = Nothing Then
                         Config.SetValue("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, 0)
                         Config.Save()
@@ -1003,7 +1002,7 @@ Public Class Cargo : Inherits Script
                         PlayerChar.Task.WarpOutOfVehicle(PlayerChar.LastVehicle)
                     End If
                     Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
-                    Dim testst As String = Config.GetValue("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, slot9P.Z.ToString)
+                    Dim testst As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
                     If testst = Nothing Then
                         Config.SetValue("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, 0)
                         Config.Save()
@@ -1040,7 +1039,7 @@ Public Class Cargo : Inherits Script
                         PlayerChar.Task.WarpOutOfVehicle(PlayerChar.LastVehicle)
                     End If
                     Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
-                    Dim testst As String = Config.GetValue("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, slot10P.Z.ToString)
+                    Dim testst As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
                     If testst = Nothing Then
                         Config.SetValue("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, 0)
                         Config.Save()
@@ -1077,7 +1076,7 @@ Public Class Cargo : Inherits Script
                         PlayerChar.Task.WarpOutOfVehicle(PlayerChar.LastVehicle)
                     End If
                     Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
-                    Dim testst As String = Config.GetValue("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, slot11P.Z.ToString)
+                    Dim testst As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
                     If testst = Nothing Then
                         Config.SetValue("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, 0)
                         Config.Save()
@@ -1114,7 +1113,7 @@ Public Class Cargo : Inherits Script
                         PlayerChar.Task.WarpOutOfVehicle(PlayerChar.LastVehicle)
                     End If
                     Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
-                    Dim testst As String = Config.GetValue("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, slot12P.Z.ToString)
+                    Dim testst As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
                     If testst = Nothing Then
                         Config.SetValue("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, 0)
                         Config.Save()
@@ -1152,7 +1151,7 @@ Public Class Cargo : Inherits Script
                         PlayerChar.Task.WarpOutOfVehicle(PlayerChar.LastVehicle)
                     End If
                     Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
-                    Dim testst As String = Config.GetValue("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, slot13P.Z.ToString)
+                    Dim testst As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
                     If testst = Nothing Then
                         Config.SetValue("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, 0)
                         Config.Save()
@@ -1188,7 +1187,7 @@ Public Class Cargo : Inherits Script
                         PlayerChar.Task.WarpOutOfVehicle(PlayerChar.LastVehicle)
                     End If
                     Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
-                    Dim testst As String = Config.GetValue("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, slot14P.Z.ToString)
+                    Dim testst As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
                     If testst = Nothing Then
                         Config.SetValue("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, 0)
                         Config.Save()
@@ -1224,7 +1223,7 @@ Public Class Cargo : Inherits Script
                         PlayerChar.Task.WarpOutOfVehicle(PlayerChar.LastVehicle)
                     End If
                     Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
-                    Dim testst As String = Config.GetValue("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, slot15P.Z.ToString)
+                    Dim testst As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
                     If testst = Nothing Then
                         Config.SetValue("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, 0)
                         Config.Save()

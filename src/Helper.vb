@@ -325,7 +325,7 @@ Public Class Helper
             ' on the next spawn.
             Cargo.Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
 
-            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot1V.Model.Hash.ToString, Cargo.slot1P.Z.ToString)
+            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot1V.Model.Hash.ToString, Nothing)
             ' When the lookup gives Nothing, the model gets a 0.0 entry that is saved at once. It
             ' is then treated as no offset, leaving Z at the base -4.0.
             If veh = Nothing Then
@@ -366,7 +366,7 @@ Public Class Helper
 
             Cargo.Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
 
-            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot2V.Model.Hash.ToString, Cargo.slot2P.Z.ToString)
+            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot2V.Model.Hash.ToString, Nothing)
             If veh = Nothing Then
                 Cargo.Config.SetValue(Of String)("VEHCOORDS", Cargo.slot2V.Model.Hash.ToString, 0.0)
                 Cargo.Config.Save()
@@ -396,7 +396,7 @@ Public Class Helper
 
             Cargo.Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
 
-            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot3V.Model.Hash.ToString, Cargo.slot3P.Z.ToString)
+            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot3V.Model.Hash.ToString, Nothing)
             If veh = Nothing Then
                 Cargo.Config.SetValue(Of String)("VEHCOORDS", Cargo.slot3V.Model.Hash.ToString, 0.0)
                 Cargo.Config.Save()
@@ -425,7 +425,7 @@ Public Class Helper
             Cargo.slot4I2.SetRightLabel(Cargo.slot4V.FriendlyName)
             Cargo.Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
 
-            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot4V.Model.Hash.ToString, Cargo.slot4P.Z.ToString)
+            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot4V.Model.Hash.ToString, Nothing)
             If veh = Nothing Then
                 Cargo.Config.SetValue(Of String)("VEHCOORDS", Cargo.slot4V.Model.Hash.ToString, 0.0)
                 Cargo.Config.Save()
@@ -454,7 +454,7 @@ Public Class Helper
             Cargo.slot5I2.SetRightLabel(Cargo.slot5V.FriendlyName)
             Cargo.Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
 
-            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot5V.Model.Hash.ToString, Cargo.slot5P.Z.ToString)
+            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot5V.Model.Hash.ToString, Nothing)
             If veh = Nothing Then
                 Cargo.Config.SetValue(Of String)("VEHCOORDS", Cargo.slot5V.Model.Hash.ToString, 0.0)
                 Cargo.Config.Save()
@@ -484,7 +484,7 @@ Public Class Helper
 
             Cargo.Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
 
-            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot6V.Model.Hash.ToString, Cargo.slot6P.Z.ToString)
+            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot6V.Model.Hash.ToString, Nothing)
             If veh = Nothing Then
                 Cargo.Config.SetValue(Of String)("VEHCOORDS", Cargo.slot6V.Model.Hash.ToString, 0.0)
                 Cargo.Config.Save()
@@ -514,7 +514,7 @@ Public Class Helper
 
             Cargo.Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
 
-            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot7V.Model.Hash.ToString, Cargo.slot7P.Z.ToString)
+            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot7V.Model.Hash.ToString, Nothing)
             If veh = Nothing Then
                 Cargo.Config.SetValue(Of String)("VEHCOORDS", Cargo.slot7V.Model.Hash.ToString, 0.0)
                 Cargo.Config.Save()
@@ -544,7 +544,7 @@ Public Class Helper
 
             Cargo.Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
 
-            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot8V.Model.Hash.ToString, Cargo.slot8P.Z.ToString)
+            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot8V.Model.Hash.ToString, Nothing)
             If veh = Nothing Then
                 Cargo.Config.SetValue(Of String)("VEHCOORDS", Cargo.slot8V.Model.Hash.ToString, 0.0)
                 Cargo.Config.Save()
@@ -576,7 +576,7 @@ Public Class Helper
 
             Cargo.Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
 
-            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot9V.Model.Hash.ToString, Cargo.slot9P.Z.ToString)
+            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot9V.Model.Hash.ToString, Nothing)
             If veh = Nothing Then
                 Cargo.Config.SetValue(Of String)("VEHCOORDS", Cargo.slot9V.Model.Hash.ToString, 0.0)
                 Cargo.Config.Save()
@@ -606,7 +606,7 @@ Public Class Helper
 
             Cargo.Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
 
-            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot10V.Model.Hash.ToString, Cargo.slot10P.Z.ToString)
+            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot10V.Model.Hash.ToString, Nothing)
             If veh = Nothing Then
                 Cargo.Config.SetValue(Of String)("VEHCOORDS", Cargo.slot10V.Model.Hash.ToString, 0.0)
                 Cargo.Config.Save()
@@ -636,7 +636,7 @@ Public Class Helper
 
             Cargo.Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
 
-            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot11V.Model.Hash.ToString, Cargo.slot11P.Z.ToString)
+            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot11V.Model.Hash.ToString, Nothing)
             If veh = Nothing Then
                 Cargo.Config.SetValue(Of String)("VEHCOORDS", Cargo.slot11V.Model.Hash.ToString, 0.0)
                 Cargo.Config.Save()
@@ -666,7 +666,7 @@ Public Class Helper
 
             Cargo.Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
 
-            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot12V.Model.Hash.ToString, Cargo.slot12P.Z.ToString)
+            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot12V.Model.Hash.ToString, Nothing)
             If veh = Nothing Then
                 Cargo.Config.SetValue(Of String)("VEHCOORDS", Cargo.slot12V.Model.Hash.ToString, 0.0)
                 Cargo.Config.Save()
@@ -696,7 +696,7 @@ Public Class Helper
 
             Cargo.Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
 
-            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot13V.Model.Hash.ToString, Cargo.slot13P.Z.ToString)
+            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot13V.Model.Hash.ToString, Nothing)
             If veh = Nothing Then
                 Cargo.Config.SetValue(Of String)("VEHCOORDS", Cargo.slot13V.Model.Hash.ToString, 0.0)
                 Cargo.Config.Save()
@@ -726,7 +726,7 @@ Public Class Helper
 
             Cargo.Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
 
-            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot14V.Model.Hash.ToString, Cargo.slot14P.Z.ToString)
+            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot14V.Model.Hash.ToString, Nothing)
             If veh = Nothing Then
                 Cargo.Config.SetValue(Of String)("VEHCOORDS", Cargo.slot14V.Model.Hash.ToString, 0.0)
                 Cargo.Config.Save()
@@ -758,7 +758,7 @@ Public Class Helper
 
             Cargo.Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
 
-            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot15V.Model.Hash.ToString, Cargo.slot15P.Z.ToString)
+            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot15V.Model.Hash.ToString, Nothing)
             If veh = Nothing Then
                 Cargo.Config.SetValue(Of String)("VEHCOORDS", Cargo.slot15V.Model.Hash.ToString, 0.0)
                 Cargo.Config.Save()

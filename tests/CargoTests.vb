@@ -116,4 +116,18 @@ Public Class CargoTests
         Assert.Equal(-4.5F, car.AttachOffset.Z)
         Assert.Equal("-0.5", StoredHeight("adder"))
     End Sub
+
+    <Fact>
+    Public Sub AModelWithNoHeightGetsZeroAndTheSlotsBaseHeight()
+        Choose(Item.Spawn)
+        Choose(Item.AttachDetach)
+        Dim car As Vehicle = Host.Drive("adder", VehicleClass.Super)
+        Press(GTA.Control.FrontendAccept)
+        Assert.Equal(-4.0F, car.AttachOffset.Z)
+        Assert.Equal("0", StoredHeight("adder"))
+        WriteSettings("[VEHCOORDS]")
+        Choose(Item.ReSpawn)
+        Assert.Equal(-4.0F, Cargo.slot1V.AttachOffset.Z)
+        Assert.Equal("0", StoredHeight("adder"))
+    End Sub
 End Class
