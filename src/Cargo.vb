@@ -694,23 +694,23 @@ Public Class Cargo : Inherits Script
                     Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
                     ' The key is the vehicle's model hash as a decimal string under VEHCOORDS. The
                     ' lookup gives Nothing for a model with no entry.
-                    Dim testst As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
+                    Dim height As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
                     ' In Visual Basic, a String compared with = Nothing is also true for an empty
                     ' string. So a key that exists with a blank value lands here too: 0 is written
                     ' for that model and the value is treated as "0.0".
-                    If testst = Nothing Then
+                    If height = Nothing Then
                         Config.SetValue("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, 0)
                         Config.Save()
-                        testst = "0.0"
+                        height = "0.0"
                     End If
                     ' The stored text is split into a sign and a magnitude. For example, "-0.35"
                     ' passes ("-", 0.35) and "1.2" passes ("+", 1.2). Remove(0, 1) drops the first
                     ' character whatever it is, so only a leading minus works as a sign.
                     ' Convert.ToSingle parses with the current culture's decimal separator.
-                    If testst.Contains("-") Then
-                        Helper.UpdateSLOT1ZCoords("-", Convert.ToSingle(testst.Remove(0, 1)))
+                    If height.Contains("-") Then
+                        Helper.UpdateSLOT1ZCoords("-", Convert.ToSingle(height.Remove(0, 1)))
                     Else
-                        Helper.UpdateSLOT1ZCoords("+", Convert.ToSingle(testst))
+                        Helper.UpdateSLOT1ZCoords("+", Convert.ToSingle(height))
                     End If
                     ' The slot's Z has to be updated before this call, because slot1P is passed as
                     ' it stands. Position and rotation are applied relative to the plane's
@@ -742,16 +742,16 @@ Public Class Cargo : Inherits Script
                         PlayerChar.Task.WarpOutOfVehicle(PlayerChar.LastVehicle)
                     End If
                     Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
-                    Dim testst As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
-                    If testst = Nothing Then
+                    Dim height As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
+                    If height = Nothing Then
                         Config.SetValue("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, 0)
                         Config.Save()
-                        testst = "0.0"
+                        height = "0.0"
                     End If
-                    If testst.Contains("-") Then
-                        Helper.UpdateSLOT2ZCoords("-", Convert.ToSingle(testst.Remove(0, 1)))
+                    If height.Contains("-") Then
+                        Helper.UpdateSLOT2ZCoords("-", Convert.ToSingle(height.Remove(0, 1)))
                     Else
-                        Helper.UpdateSLOT2ZCoords("+", Convert.ToSingle(testst))
+                        Helper.UpdateSLOT2ZCoords("+", Convert.ToSingle(height))
                     End If
                     Helper.AttachTo(PlayerChar.LastVehicle, CargoPlane, CargoPlane.GetBoneIndex("bodyshell"), slot2P, slot2R)
                 ElseIf Not PlayerChar.IsInVehicle AndAlso selectedItem.RightLabel <> "Empty" Then
@@ -778,16 +778,16 @@ Public Class Cargo : Inherits Script
                         PlayerChar.Task.WarpOutOfVehicle(PlayerChar.LastVehicle)
                     End If
                     Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
-                    Dim testst As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
-                    If testst = Nothing Then
+                    Dim height As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
+                    If height = Nothing Then
                         Config.SetValue("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, 0)
                         Config.Save()
-                        testst = "0.0"
+                        height = "0.0"
                     End If
-                    If testst.Contains("-") Then
-                        Helper.UpdateSLOT3ZCoords("-", Convert.ToSingle(testst.Remove(0, 1)))
+                    If height.Contains("-") Then
+                        Helper.UpdateSLOT3ZCoords("-", Convert.ToSingle(height.Remove(0, 1)))
                     Else
-                        Helper.UpdateSLOT3ZCoords("+", Convert.ToSingle(testst))
+                        Helper.UpdateSLOT3ZCoords("+", Convert.ToSingle(height))
                     End If
                     Helper.AttachTo(PlayerChar.LastVehicle, CargoPlane, CargoPlane.GetBoneIndex("bodyshell"), slot3P, slot3R)
                 ElseIf Not PlayerChar.IsInVehicle AndAlso selectedItem.RightLabel <> "Empty" Then
@@ -816,16 +816,16 @@ Public Class Cargo : Inherits Script
                         PlayerChar.Task.WarpOutOfVehicle(PlayerChar.LastVehicle)
                     End If
                     Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
-                    Dim testst As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
-                    If testst = Nothing Then
+                    Dim height As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
+                    If height = Nothing Then
                         Config.SetValue("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, 0)
                         Config.Save()
-                        testst = "0.0"
+                        height = "0.0"
                     End If
-                    If testst.Contains("-") Then
-                        Helper.UpdateSLOT4ZCoords("-", Convert.ToSingle(testst.Remove(0, 1)))
+                    If height.Contains("-") Then
+                        Helper.UpdateSLOT4ZCoords("-", Convert.ToSingle(height.Remove(0, 1)))
                     Else
-                        Helper.UpdateSLOT4ZCoords("+", Convert.ToSingle(testst))
+                        Helper.UpdateSLOT4ZCoords("+", Convert.ToSingle(height))
                     End If
                     Helper.AttachTo(PlayerChar.LastVehicle, CargoPlane, CargoPlane.GetBoneIndex("bodyshell"), slot4P, slot4R)
                 ElseIf Not PlayerChar.IsInVehicle AndAlso selectedItem.RightLabel <> "Empty" Then
@@ -854,16 +854,16 @@ Public Class Cargo : Inherits Script
                         PlayerChar.Task.WarpOutOfVehicle(PlayerChar.LastVehicle)
                     End If
                     Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
-                    Dim testst As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
-                    If testst = Nothing Then
+                    Dim height As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
+                    If height = Nothing Then
                         Config.SetValue("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, 0)
                         Config.Save()
-                        testst = "0.0"
+                        height = "0.0"
                     End If
-                    If testst.Contains("-") Then
-                        Helper.UpdateSLOT5ZCoords("-", Convert.ToSingle(testst.Remove(0, 1)))
+                    If height.Contains("-") Then
+                        Helper.UpdateSLOT5ZCoords("-", Convert.ToSingle(height.Remove(0, 1)))
                     Else
-                        Helper.UpdateSLOT5ZCoords("+", Convert.ToSingle(testst))
+                        Helper.UpdateSLOT5ZCoords("+", Convert.ToSingle(height))
                     End If
                     Helper.AttachTo(PlayerChar.LastVehicle, CargoPlane, CargoPlane.GetBoneIndex("bodyshell"), slot5P, slot5R)
                 ElseIf Not PlayerChar.IsInVehicle AndAlso selectedItem.RightLabel <> "Empty" Then
@@ -891,16 +891,16 @@ Public Class Cargo : Inherits Script
                         PlayerChar.Task.WarpOutOfVehicle(PlayerChar.LastVehicle)
                     End If
                     Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
-                    Dim testst As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
-                    If testst = Nothing Then
+                    Dim height As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
+                    If height = Nothing Then
                         Config.SetValue("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, 0)
                         Config.Save()
-                        testst = "0.0"
+                        height = "0.0"
                     End If
-                    If testst.Contains("-") Then
-                        Helper.UpdateSLOT6ZCoords("-", Convert.ToSingle(testst.Remove(0, 1)))
+                    If height.Contains("-") Then
+                        Helper.UpdateSLOT6ZCoords("-", Convert.ToSingle(height.Remove(0, 1)))
                     Else
-                        Helper.UpdateSLOT6ZCoords("+", Convert.ToSingle(testst))
+                        Helper.UpdateSLOT6ZCoords("+", Convert.ToSingle(height))
                     End If
                     Helper.AttachTo(PlayerChar.LastVehicle, CargoPlane, CargoPlane.GetBoneIndex("bodyshell"), slot6P, slot6R)
                 ElseIf Not PlayerChar.IsInVehicle AndAlso selectedItem.RightLabel <> "Empty" Then
@@ -928,16 +928,16 @@ Public Class Cargo : Inherits Script
                         PlayerChar.Task.WarpOutOfVehicle(PlayerChar.LastVehicle)
                     End If
                     Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
-                    Dim testst As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
-                    If testst = Nothing Then
+                    Dim height As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
+                    If height = Nothing Then
                         Config.SetValue("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, 0)
                         Config.Save()
-                        testst = "0.0"
+                        height = "0.0"
                     End If
-                    If testst.Contains("-") Then
-                        Helper.UpdateSLOT7ZCoords("-", Convert.ToSingle(testst.Remove(0, 1)))
+                    If height.Contains("-") Then
+                        Helper.UpdateSLOT7ZCoords("-", Convert.ToSingle(height.Remove(0, 1)))
                     Else
-                        Helper.UpdateSLOT7ZCoords("+", Convert.ToSingle(testst))
+                        Helper.UpdateSLOT7ZCoords("+", Convert.ToSingle(height))
                     End If
                     Helper.AttachTo(PlayerChar.LastVehicle, CargoPlane, CargoPlane.GetBoneIndex("bodyshell"), slot7P, slot7R)
                 ElseIf Not PlayerChar.IsInVehicle AndAlso selectedItem.RightLabel <> "Empty" Then
@@ -965,16 +965,16 @@ Public Class Cargo : Inherits Script
                         PlayerChar.Task.WarpOutOfVehicle(PlayerChar.LastVehicle)
                     End If
                     Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
-                    Dim testst As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
-                    If testst = Nothing Then
+                    Dim height As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
+                    If height = Nothing Then
                         Config.SetValue("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, 0)
                         Config.Save()
-                        testst = "0.0"
+                        height = "0.0"
                     End If
-                    If testst.Contains("-") Then
-                        Helper.UpdateSLOT8ZCoords("-", Convert.ToSingle(testst.Remove(0, 1)))
+                    If height.Contains("-") Then
+                        Helper.UpdateSLOT8ZCoords("-", Convert.ToSingle(height.Remove(0, 1)))
                     Else
-                        Helper.UpdateSLOT8ZCoords("+", Convert.ToSingle(testst))
+                        Helper.UpdateSLOT8ZCoords("+", Convert.ToSingle(height))
                     End If
                     Helper.AttachTo(PlayerChar.LastVehicle, CargoPlane, CargoPlane.GetBoneIndex("bodyshell"), slot8P, slot8R)
                 ElseIf Not PlayerChar.IsInVehicle AndAlso selectedItem.RightLabel <> "Empty" Then
@@ -1002,16 +1002,16 @@ Public Class Cargo : Inherits Script
                         PlayerChar.Task.WarpOutOfVehicle(PlayerChar.LastVehicle)
                     End If
                     Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
-                    Dim testst As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
-                    If testst = Nothing Then
+                    Dim height As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
+                    If height = Nothing Then
                         Config.SetValue("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, 0)
                         Config.Save()
-                        testst = "0.0"
+                        height = "0.0"
                     End If
-                    If testst.Contains("-") Then
-                        Helper.UpdateSLOT9ZCoords("-", Convert.ToSingle(testst.Remove(0, 1)))
+                    If height.Contains("-") Then
+                        Helper.UpdateSLOT9ZCoords("-", Convert.ToSingle(height.Remove(0, 1)))
                     Else
-                        Helper.UpdateSLOT9ZCoords("+", Convert.ToSingle(testst))
+                        Helper.UpdateSLOT9ZCoords("+", Convert.ToSingle(height))
                     End If
                     Helper.AttachTo(PlayerChar.LastVehicle, CargoPlane, CargoPlane.GetBoneIndex("bodyshell"), slot9P, slot9R)
                 ElseIf Not PlayerChar.IsInVehicle AndAlso selectedItem.RightLabel <> "Empty" Then
@@ -1039,16 +1039,16 @@ Public Class Cargo : Inherits Script
                         PlayerChar.Task.WarpOutOfVehicle(PlayerChar.LastVehicle)
                     End If
                     Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
-                    Dim testst As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
-                    If testst = Nothing Then
+                    Dim height As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
+                    If height = Nothing Then
                         Config.SetValue("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, 0)
                         Config.Save()
-                        testst = "0.0"
+                        height = "0.0"
                     End If
-                    If testst.Contains("-") Then
-                        Helper.UpdateSLOT10ZCoords("-", Convert.ToSingle(testst.Remove(0, 1)))
+                    If height.Contains("-") Then
+                        Helper.UpdateSLOT10ZCoords("-", Convert.ToSingle(height.Remove(0, 1)))
                     Else
-                        Helper.UpdateSLOT10ZCoords("+", Convert.ToSingle(testst))
+                        Helper.UpdateSLOT10ZCoords("+", Convert.ToSingle(height))
                     End If
                     Helper.AttachTo(PlayerChar.LastVehicle, CargoPlane, CargoPlane.GetBoneIndex("bodyshell"), slot10P, slot10R)
                 ElseIf Not PlayerChar.IsInVehicle AndAlso selectedItem.RightLabel <> "Empty" Then
@@ -1076,16 +1076,16 @@ Public Class Cargo : Inherits Script
                         PlayerChar.Task.WarpOutOfVehicle(PlayerChar.LastVehicle)
                     End If
                     Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
-                    Dim testst As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
-                    If testst = Nothing Then
+                    Dim height As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
+                    If height = Nothing Then
                         Config.SetValue("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, 0)
                         Config.Save()
-                        testst = "0.0"
+                        height = "0.0"
                     End If
-                    If testst.Contains("-") Then
-                        Helper.UpdateSLOT11ZCoords("-", Convert.ToSingle(testst.Remove(0, 1)))
+                    If height.Contains("-") Then
+                        Helper.UpdateSLOT11ZCoords("-", Convert.ToSingle(height.Remove(0, 1)))
                     Else
-                        Helper.UpdateSLOT11ZCoords("+", Convert.ToSingle(testst))
+                        Helper.UpdateSLOT11ZCoords("+", Convert.ToSingle(height))
                     End If
                     Helper.AttachTo(PlayerChar.LastVehicle, CargoPlane, CargoPlane.GetBoneIndex("bodyshell"), slot11P, slot11R)
                 ElseIf Not PlayerChar.IsInVehicle AndAlso selectedItem.RightLabel <> "Empty" Then
@@ -1113,16 +1113,16 @@ Public Class Cargo : Inherits Script
                         PlayerChar.Task.WarpOutOfVehicle(PlayerChar.LastVehicle)
                     End If
                     Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
-                    Dim testst As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
-                    If testst = Nothing Then
+                    Dim height As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
+                    If height = Nothing Then
                         Config.SetValue("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, 0)
                         Config.Save()
-                        testst = "0.0"
+                        height = "0.0"
                     End If
-                    If testst.Contains("-") Then
-                        Helper.UpdateSLOT12ZCoords("-", Convert.ToSingle(testst.Remove(0, 1)))
+                    If height.Contains("-") Then
+                        Helper.UpdateSLOT12ZCoords("-", Convert.ToSingle(height.Remove(0, 1)))
                     Else
-                        Helper.UpdateSLOT12ZCoords("+", Convert.ToSingle(testst))
+                        Helper.UpdateSLOT12ZCoords("+", Convert.ToSingle(height))
                     End If
                     Helper.AttachTo(PlayerChar.LastVehicle, CargoPlane, CargoPlane.GetBoneIndex("bodyshell"), slot12P, slot12R)
                 ElseIf Not PlayerChar.IsInVehicle AndAlso selectedItem.RightLabel <> "Empty" Then
@@ -1151,16 +1151,16 @@ Public Class Cargo : Inherits Script
                         PlayerChar.Task.WarpOutOfVehicle(PlayerChar.LastVehicle)
                     End If
                     Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
-                    Dim testst As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
-                    If testst = Nothing Then
+                    Dim height As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
+                    If height = Nothing Then
                         Config.SetValue("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, 0)
                         Config.Save()
-                        testst = "0.0"
+                        height = "0.0"
                     End If
-                    If testst.Contains("-") Then
-                        Helper.UpdateSLOT13ZCoords("-", Convert.ToSingle(testst.Remove(0, 1)))
+                    If height.Contains("-") Then
+                        Helper.UpdateSLOT13ZCoords("-", Convert.ToSingle(height.Remove(0, 1)))
                     Else
-                        Helper.UpdateSLOT13ZCoords("+", Convert.ToSingle(testst))
+                        Helper.UpdateSLOT13ZCoords("+", Convert.ToSingle(height))
                     End If
                     Helper.AttachTo(PlayerChar.LastVehicle, CargoPlane, CargoPlane.GetBoneIndex("bodyshell"), slot13P, slot13R)
                 ElseIf Not PlayerChar.IsInVehicle AndAlso selectedItem.RightLabel <> "Empty" Then
@@ -1187,16 +1187,16 @@ Public Class Cargo : Inherits Script
                         PlayerChar.Task.WarpOutOfVehicle(PlayerChar.LastVehicle)
                     End If
                     Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
-                    Dim testst As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
-                    If testst = Nothing Then
+                    Dim height As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
+                    If height = Nothing Then
                         Config.SetValue("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, 0)
                         Config.Save()
-                        testst = "0.0"
+                        height = "0.0"
                     End If
-                    If testst.Contains("-") Then
-                        Helper.UpdateSLOT14ZCoords("-", Convert.ToSingle(testst.Remove(0, 1)))
+                    If height.Contains("-") Then
+                        Helper.UpdateSLOT14ZCoords("-", Convert.ToSingle(height.Remove(0, 1)))
                     Else
-                        Helper.UpdateSLOT14ZCoords("+", Convert.ToSingle(testst))
+                        Helper.UpdateSLOT14ZCoords("+", Convert.ToSingle(height))
                     End If
                     Helper.AttachTo(PlayerChar.LastVehicle, CargoPlane, CargoPlane.GetBoneIndex("bodyshell"), slot14P, slot14R)
                 ElseIf Not PlayerChar.IsInVehicle AndAlso selectedItem.RightLabel <> "Empty" Then
@@ -1223,16 +1223,16 @@ Public Class Cargo : Inherits Script
                         PlayerChar.Task.WarpOutOfVehicle(PlayerChar.LastVehicle)
                     End If
                     Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
-                    Dim testst As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
-                    If testst = Nothing Then
+                    Dim height As String = Config.GetValue(Of String)("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
+                    If height = Nothing Then
                         Config.SetValue("VEHCOORDS", PlayerChar.LastVehicle.Model.Hash.ToString, 0)
                         Config.Save()
-                        testst = "0.0"
+                        height = "0.0"
                     End If
-                    If testst.Contains("-") Then
-                        Helper.UpdateSLOT15ZCoords("-", Convert.ToSingle(testst.Remove(0, 1)))
+                    If height.Contains("-") Then
+                        Helper.UpdateSLOT15ZCoords("-", Convert.ToSingle(height.Remove(0, 1)))
                     Else
-                        Helper.UpdateSLOT15ZCoords("+", Convert.ToSingle(testst))
+                        Helper.UpdateSLOT15ZCoords("+", Convert.ToSingle(height))
                     End If
                     Helper.AttachTo(PlayerChar.LastVehicle, CargoPlane, CargoPlane.GetBoneIndex("bodyshell"), slot15P, slot15R)
                 ElseIf Not PlayerChar.IsInVehicle AndAlso selectedItem.RightLabel <> "Empty" Then
