@@ -19,14 +19,14 @@ Public Class Helper
 
         ' The key is the model hash as a decimal string. SpawnAll reads the same key, so one
         ' stored height applies to that model in every slot.
-        Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
-        If veh = Nothing Then
+        Dim height As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.PlayerChar.LastVehicle.Model.Hash.ToString, Nothing)
+        If height = Nothing Then
             ' Saved straight away so the value survives even if nothing else saves the config
             ' later.
             Cargo.Config.SetValue(Of String)("VEHCOORDS", Cargo.PlayerChar.LastVehicle.Model.Hash.ToString, Cargo.GroundHeight)
             Cargo.Config.Save()
 
-            veh = Cargo.GroundHeight
+            height = Cargo.GroundHeight
 
         Else
 
@@ -325,24 +325,24 @@ Public Class Helper
             ' on the next spawn.
             Cargo.Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
 
-            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot1V.Model.Hash.ToString, Nothing)
+            Dim height As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot1V.Model.Hash.ToString, Nothing)
             ' When the lookup gives Nothing, the model gets a 0.0 entry that is saved at once. It
             ' is then treated as no offset, leaving Z at the base -4.0.
-            If veh = Nothing Then
+            If height = Nothing Then
                 Cargo.Config.SetValue(Of String)("VEHCOORDS", Cargo.slot1V.Model.Hash.ToString, 0.0)
                 Cargo.Config.Save()
 
-                veh = "0.0"
+                height = "0.0"
             End If
 
             ' The sign is read as text. The leading character is dropped and the rest is parsed as
             ' the amount. For example, "-0.5" lowers the slot to Z -4.5 and "1.2" raises it to
             ' -2.8. The minus must be the first character, because Remove always strips position
             ' 0.
-            If veh.Contains("-") Then
-                UpdateSlot1ZCoords("-", Convert.ToSingle(veh.Remove(0, 1)))
+            If height.Contains("-") Then
+                UpdateSlot1ZCoords("-", Convert.ToSingle(height.Remove(0, 1)))
             Else
-                UpdateSlot1ZCoords("+", Convert.ToSingle(veh))
+                UpdateSlot1ZCoords("+", Convert.ToSingle(height))
             End If
 
             ' The slot offset must be updated before this call, because AttachTo reads
@@ -366,18 +366,18 @@ Public Class Helper
 
             Cargo.Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
 
-            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot2V.Model.Hash.ToString, Nothing)
-            If veh = Nothing Then
+            Dim height As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot2V.Model.Hash.ToString, Nothing)
+            If height = Nothing Then
                 Cargo.Config.SetValue(Of String)("VEHCOORDS", Cargo.slot2V.Model.Hash.ToString, 0.0)
                 Cargo.Config.Save()
 
-                veh = "0.0"
+                height = "0.0"
             End If
 
-            If veh.Contains("-") Then
-                UpdateSlot2ZCoords("-", Convert.ToSingle(veh.Remove(0, 1)))
+            If height.Contains("-") Then
+                UpdateSlot2ZCoords("-", Convert.ToSingle(height.Remove(0, 1)))
             Else
-                UpdateSlot2ZCoords("+", Convert.ToSingle(veh))
+                UpdateSlot2ZCoords("+", Convert.ToSingle(height))
             End If
 
             AttachTo(Cargo.slot2V, Cargo.CargoPlane, Cargo.CargoPlane.GetBoneIndex("bodyshell"), Cargo.slot2P, Cargo.slot2R)
@@ -396,18 +396,18 @@ Public Class Helper
 
             Cargo.Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
 
-            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot3V.Model.Hash.ToString, Nothing)
-            If veh = Nothing Then
+            Dim height As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot3V.Model.Hash.ToString, Nothing)
+            If height = Nothing Then
                 Cargo.Config.SetValue(Of String)("VEHCOORDS", Cargo.slot3V.Model.Hash.ToString, 0.0)
                 Cargo.Config.Save()
 
-                veh = "0.0"
+                height = "0.0"
             End If
 
-            If veh.Contains("-") Then
-                UpdateSlot3ZCoords("-", Convert.ToSingle(veh.Remove(0, 1)))
+            If height.Contains("-") Then
+                UpdateSlot3ZCoords("-", Convert.ToSingle(height.Remove(0, 1)))
             Else
-                UpdateSlot3ZCoords("+", Convert.ToSingle(veh))
+                UpdateSlot3ZCoords("+", Convert.ToSingle(height))
             End If
 
             AttachTo(Cargo.slot3V, Cargo.CargoPlane, Cargo.CargoPlane.GetBoneIndex("bodyshell"), Cargo.slot3P, Cargo.slot3R)
@@ -425,18 +425,18 @@ Public Class Helper
             Cargo.slot4I2.SetRightLabel(Cargo.slot4V.FriendlyName)
             Cargo.Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
 
-            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot4V.Model.Hash.ToString, Nothing)
-            If veh = Nothing Then
+            Dim height As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot4V.Model.Hash.ToString, Nothing)
+            If height = Nothing Then
                 Cargo.Config.SetValue(Of String)("VEHCOORDS", Cargo.slot4V.Model.Hash.ToString, 0.0)
                 Cargo.Config.Save()
 
-                veh = "0.0"
+                height = "0.0"
             End If
 
-            If veh.Contains("-") Then
-                UpdateSlot4ZCoords("-", Convert.ToSingle(veh.Remove(0, 1)))
+            If height.Contains("-") Then
+                UpdateSlot4ZCoords("-", Convert.ToSingle(height.Remove(0, 1)))
             Else
-                UpdateSlot4ZCoords("+", Convert.ToSingle(veh))
+                UpdateSlot4ZCoords("+", Convert.ToSingle(height))
             End If
 
             AttachTo(Cargo.slot4V, Cargo.CargoPlane, Cargo.CargoPlane.GetBoneIndex("bodyshell"), Cargo.slot4P, Cargo.slot4R)
@@ -454,18 +454,18 @@ Public Class Helper
             Cargo.slot5I2.SetRightLabel(Cargo.slot5V.FriendlyName)
             Cargo.Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
 
-            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot5V.Model.Hash.ToString, Nothing)
-            If veh = Nothing Then
+            Dim height As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot5V.Model.Hash.ToString, Nothing)
+            If height = Nothing Then
                 Cargo.Config.SetValue(Of String)("VEHCOORDS", Cargo.slot5V.Model.Hash.ToString, 0.0)
                 Cargo.Config.Save()
 
-                veh = "0.0"
+                height = "0.0"
             End If
 
-            If veh.Contains("-") Then
-                UpdateSlot5ZCoords("-", Convert.ToSingle(veh.Remove(0, 1)))
+            If height.Contains("-") Then
+                UpdateSlot5ZCoords("-", Convert.ToSingle(height.Remove(0, 1)))
             Else
-                UpdateSlot5ZCoords("+", Convert.ToSingle(veh))
+                UpdateSlot5ZCoords("+", Convert.ToSingle(height))
             End If
 
             AttachTo(Cargo.slot5V, Cargo.CargoPlane, Cargo.CargoPlane.GetBoneIndex("bodyshell"), Cargo.slot5P, Cargo.slot5R)
@@ -484,18 +484,18 @@ Public Class Helper
 
             Cargo.Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
 
-            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot6V.Model.Hash.ToString, Nothing)
-            If veh = Nothing Then
+            Dim height As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot6V.Model.Hash.ToString, Nothing)
+            If height = Nothing Then
                 Cargo.Config.SetValue(Of String)("VEHCOORDS", Cargo.slot6V.Model.Hash.ToString, 0.0)
                 Cargo.Config.Save()
 
-                veh = "0.0"
+                height = "0.0"
             End If
 
-            If veh.Contains("-") Then
-                UpdateSlot6ZCoords("-", Convert.ToSingle(veh.Remove(0, 1)))
+            If height.Contains("-") Then
+                UpdateSlot6ZCoords("-", Convert.ToSingle(height.Remove(0, 1)))
             Else
-                UpdateSlot6ZCoords("+", Convert.ToSingle(veh))
+                UpdateSlot6ZCoords("+", Convert.ToSingle(height))
             End If
 
             AttachTo(Cargo.slot6V, Cargo.CargoPlane, Cargo.CargoPlane.GetBoneIndex("bodyshell"), Cargo.slot6P, Cargo.slot6R)
@@ -514,18 +514,18 @@ Public Class Helper
 
             Cargo.Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
 
-            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot7V.Model.Hash.ToString, Nothing)
-            If veh = Nothing Then
+            Dim height As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot7V.Model.Hash.ToString, Nothing)
+            If height = Nothing Then
                 Cargo.Config.SetValue(Of String)("VEHCOORDS", Cargo.slot7V.Model.Hash.ToString, 0.0)
                 Cargo.Config.Save()
 
-                veh = "0.0"
+                height = "0.0"
             End If
 
-            If veh.Contains("-") Then
-                UpdateSLOT7ZCoords("-", Convert.ToSingle(veh.Remove(0, 1)))
+            If height.Contains("-") Then
+                UpdateSLOT7ZCoords("-", Convert.ToSingle(height.Remove(0, 1)))
             Else
-                UpdateSLOT7ZCoords("+", Convert.ToSingle(veh))
+                UpdateSLOT7ZCoords("+", Convert.ToSingle(height))
             End If
 
             AttachTo(Cargo.slot7V, Cargo.CargoPlane, Cargo.CargoPlane.GetBoneIndex("bodyshell"), Cargo.slot7P, Cargo.slot7R)
@@ -544,18 +544,18 @@ Public Class Helper
 
             Cargo.Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
 
-            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot8V.Model.Hash.ToString, Nothing)
-            If veh = Nothing Then
+            Dim height As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot8V.Model.Hash.ToString, Nothing)
+            If height = Nothing Then
                 Cargo.Config.SetValue(Of String)("VEHCOORDS", Cargo.slot8V.Model.Hash.ToString, 0.0)
                 Cargo.Config.Save()
 
-                veh = "0.0"
+                height = "0.0"
             End If
 
-            If veh.Contains("-") Then
-                UpdateSLOT8ZCoords("-", Convert.ToSingle(veh.Remove(0, 1)))
+            If height.Contains("-") Then
+                UpdateSLOT8ZCoords("-", Convert.ToSingle(height.Remove(0, 1)))
             Else
-                UpdateSLOT8ZCoords("+", Convert.ToSingle(veh))
+                UpdateSLOT8ZCoords("+", Convert.ToSingle(height))
             End If
 
             AttachTo(Cargo.slot8V, Cargo.CargoPlane, Cargo.CargoPlane.GetBoneIndex("bodyshell"), Cargo.slot8P, Cargo.slot8R)
@@ -576,18 +576,18 @@ Public Class Helper
 
             Cargo.Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
 
-            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot9V.Model.Hash.ToString, Nothing)
-            If veh = Nothing Then
+            Dim height As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot9V.Model.Hash.ToString, Nothing)
+            If height = Nothing Then
                 Cargo.Config.SetValue(Of String)("VEHCOORDS", Cargo.slot9V.Model.Hash.ToString, 0.0)
                 Cargo.Config.Save()
 
-                veh = "0.0"
+                height = "0.0"
             End If
 
-            If veh.Contains("-") Then
-                UpdateSLOT9ZCoords("-", Convert.ToSingle(veh.Remove(0, 1)))
+            If height.Contains("-") Then
+                UpdateSLOT9ZCoords("-", Convert.ToSingle(height.Remove(0, 1)))
             Else
-                UpdateSLOT9ZCoords("+", Convert.ToSingle(veh))
+                UpdateSLOT9ZCoords("+", Convert.ToSingle(height))
             End If
 
             AttachTo(Cargo.slot9V, Cargo.CargoPlane, Cargo.CargoPlane.GetBoneIndex("bodyshell"), Cargo.slot9P, Cargo.slot9R)
@@ -606,18 +606,18 @@ Public Class Helper
 
             Cargo.Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
 
-            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot10V.Model.Hash.ToString, Nothing)
-            If veh = Nothing Then
+            Dim height As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot10V.Model.Hash.ToString, Nothing)
+            If height = Nothing Then
                 Cargo.Config.SetValue(Of String)("VEHCOORDS", Cargo.slot10V.Model.Hash.ToString, 0.0)
                 Cargo.Config.Save()
 
-                veh = "0.0"
+                height = "0.0"
             End If
 
-            If veh.Contains("-") Then
-                UpdateSLOT10ZCoords("-", Convert.ToSingle(veh.Remove(0, 1)))
+            If height.Contains("-") Then
+                UpdateSLOT10ZCoords("-", Convert.ToSingle(height.Remove(0, 1)))
             Else
-                UpdateSLOT10ZCoords("+", Convert.ToSingle(veh))
+                UpdateSLOT10ZCoords("+", Convert.ToSingle(height))
             End If
 
             AttachTo(Cargo.slot10V, Cargo.CargoPlane, Cargo.CargoPlane.GetBoneIndex("bodyshell"), Cargo.slot10P, Cargo.slot10R)
@@ -636,18 +636,18 @@ Public Class Helper
 
             Cargo.Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
 
-            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot11V.Model.Hash.ToString, Nothing)
-            If veh = Nothing Then
+            Dim height As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot11V.Model.Hash.ToString, Nothing)
+            If height = Nothing Then
                 Cargo.Config.SetValue(Of String)("VEHCOORDS", Cargo.slot11V.Model.Hash.ToString, 0.0)
                 Cargo.Config.Save()
 
-                veh = "0.0"
+                height = "0.0"
             End If
 
-            If veh.Contains("-") Then
-                UpdateSLOT11ZCoords("-", Convert.ToSingle(veh.Remove(0, 1)))
+            If height.Contains("-") Then
+                UpdateSLOT11ZCoords("-", Convert.ToSingle(height.Remove(0, 1)))
             Else
-                UpdateSLOT11ZCoords("+", Convert.ToSingle(veh))
+                UpdateSLOT11ZCoords("+", Convert.ToSingle(height))
             End If
 
             AttachTo(Cargo.slot11V, Cargo.CargoPlane, Cargo.CargoPlane.GetBoneIndex("bodyshell"), Cargo.slot11P, Cargo.slot11R)
@@ -666,18 +666,18 @@ Public Class Helper
 
             Cargo.Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
 
-            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot12V.Model.Hash.ToString, Nothing)
-            If veh = Nothing Then
+            Dim height As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot12V.Model.Hash.ToString, Nothing)
+            If height = Nothing Then
                 Cargo.Config.SetValue(Of String)("VEHCOORDS", Cargo.slot12V.Model.Hash.ToString, 0.0)
                 Cargo.Config.Save()
 
-                veh = "0.0"
+                height = "0.0"
             End If
 
-            If veh.Contains("-") Then
-                UpdateSLOT12ZCoords("-", Convert.ToSingle(veh.Remove(0, 1)))
+            If height.Contains("-") Then
+                UpdateSLOT12ZCoords("-", Convert.ToSingle(height.Remove(0, 1)))
             Else
-                UpdateSLOT12ZCoords("+", Convert.ToSingle(veh))
+                UpdateSLOT12ZCoords("+", Convert.ToSingle(height))
             End If
 
             AttachTo(Cargo.slot12V, Cargo.CargoPlane, Cargo.CargoPlane.GetBoneIndex("bodyshell"), Cargo.slot12P, Cargo.slot12R)
@@ -696,18 +696,18 @@ Public Class Helper
 
             Cargo.Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
 
-            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot13V.Model.Hash.ToString, Nothing)
-            If veh = Nothing Then
+            Dim height As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot13V.Model.Hash.ToString, Nothing)
+            If height = Nothing Then
                 Cargo.Config.SetValue(Of String)("VEHCOORDS", Cargo.slot13V.Model.Hash.ToString, 0.0)
                 Cargo.Config.Save()
 
-                veh = "0.0"
+                height = "0.0"
             End If
 
-            If veh.Contains("-") Then
-                UpdateSLOT13ZCoords("-", Convert.ToSingle(veh.Remove(0, 1)))
+            If height.Contains("-") Then
+                UpdateSLOT13ZCoords("-", Convert.ToSingle(height.Remove(0, 1)))
             Else
-                UpdateSLOT13ZCoords("+", Convert.ToSingle(veh))
+                UpdateSLOT13ZCoords("+", Convert.ToSingle(height))
             End If
 
             AttachTo(Cargo.slot13V, Cargo.CargoPlane, Cargo.CargoPlane.GetBoneIndex("bodyshell"), Cargo.slot13P, Cargo.slot13R)
@@ -726,18 +726,18 @@ Public Class Helper
 
             Cargo.Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
 
-            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot14V.Model.Hash.ToString, Nothing)
-            If veh = Nothing Then
+            Dim height As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot14V.Model.Hash.ToString, Nothing)
+            If height = Nothing Then
                 Cargo.Config.SetValue(Of String)("VEHCOORDS", Cargo.slot14V.Model.Hash.ToString, 0.0)
                 Cargo.Config.Save()
 
-                veh = "0.0"
+                height = "0.0"
             End If
 
-            If veh.Contains("-") Then
-                UpdateSLOT14ZCoords("-", Convert.ToSingle(veh.Remove(0, 1)))
+            If height.Contains("-") Then
+                UpdateSLOT14ZCoords("-", Convert.ToSingle(height.Remove(0, 1)))
             Else
-                UpdateSLOT14ZCoords("+", Convert.ToSingle(veh))
+                UpdateSLOT14ZCoords("+", Convert.ToSingle(height))
             End If
 
             AttachTo(Cargo.slot14V, Cargo.CargoPlane, Cargo.CargoPlane.GetBoneIndex("bodyshell"), Cargo.slot14P, Cargo.slot14R)
@@ -758,18 +758,18 @@ Public Class Helper
 
             Cargo.Config = ScriptSettings.Load("scripts\CargoPlaneMod.ini")
 
-            Dim veh As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot15V.Model.Hash.ToString, Nothing)
-            If veh = Nothing Then
+            Dim height As String = Cargo.Config.GetValue(Of String)("VEHCOORDS", Cargo.slot15V.Model.Hash.ToString, Nothing)
+            If height = Nothing Then
                 Cargo.Config.SetValue(Of String)("VEHCOORDS", Cargo.slot15V.Model.Hash.ToString, 0.0)
                 Cargo.Config.Save()
 
-                veh = "0.0"
+                height = "0.0"
             End If
 
-            If veh.Contains("-") Then
-                UpdateSLOT15ZCoords("-", Convert.ToSingle(veh.Remove(0, 1)))
+            If height.Contains("-") Then
+                UpdateSLOT15ZCoords("-", Convert.ToSingle(height.Remove(0, 1)))
             Else
-                UpdateSLOT15ZCoords("+", Convert.ToSingle(veh))
+                UpdateSLOT15ZCoords("+", Convert.ToSingle(height))
             End If
 
             AttachTo(Cargo.slot15V, Cargo.CargoPlane, Cargo.CargoPlane.GetBoneIndex("bodyshell"), Cargo.slot15P, Cargo.slot15R)
