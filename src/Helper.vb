@@ -25,11 +25,6 @@ Public Class Helper
             ' later.
             Cargo.Config.SetValue(Of String)("VEHCOORDS", Cargo.PlayerChar.LastVehicle.Model.Hash.ToString, Cargo.GroundHeight)
             Cargo.Config.Save()
-
-            height = Cargo.GroundHeight
-
-        Else
-
         End If
 
     End Sub
@@ -66,15 +61,7 @@ Public Class Helper
     ''' exists in the world.
     ''' </summary>
     Public Shared Function IsCargoPlaneExist() As Boolean
-        Dim result As Boolean = False
-
-        If Cargo.CargoPlane = Nothing Then
-            result = False
-        Else
-            result = True
-        End If
-
-        Return result
+        Return Cargo.CargoPlane <> Nothing
     End Function
 
     Public Shared Function GetVehicleAttachedToCargoPlane(CargoPlane As Vehicle) As Vehicle
