@@ -301,7 +301,7 @@ Public Class Cargo : Inherits Script
             Script.Wait(300)
             PlayerChar.Task.ClearAllImmediately()
             PlayerChar.Task.StandStill(1)
-            PlayerChar.Position = New Vector3(CargoPlane.GetBoneCoord("ladder").X, CargoPlane.GetBoneCoord("ladder").Y, CargoPlane.GetBoneCoord("ladder").Z)
+            PlayerChar.Position = CargoPlane.GetBoneCoord("ladder")
             Script.Wait(1)
             Script.Wait(300)
             Game.FadeScreenIn(300)
@@ -531,7 +531,7 @@ Public Class Cargo : Inherits Script
                     Script.Wait(300)
                     ' The player is placed at the ladder bone rather than in a seat, so they can
                     ' walk around the cockpit area.
-                    PlayerChar.Position = New Vector3(CargoPlane.GetBoneCoord("ladder").X, CargoPlane.GetBoneCoord("ladder").Y, CargoPlane.GetBoneCoord("ladder").Z)
+                    PlayerChar.Position = CargoPlane.GetBoneCoord("ladder")
                     Script.Wait(300)
                     Game.FadeScreenIn(300)
                 Else
